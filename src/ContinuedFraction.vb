@@ -173,7 +173,7 @@ Public Class ContinuedFraction
                     terms.RemoveAt(1)
                 End If
                 If StartPeriodicPosition > t0 Then
-                    StartPeriodicPosition -= 1
+                    StartPeriodicPosition -= 2
                 End If
                 nonZero.RemoveAt(i)
             Next
@@ -237,13 +237,12 @@ Public Class ContinuedFraction
                     End If
                 End If
             Next
-            If last = 0 Then
-                Return a.terms.Count > b.terms.Count
-            ElseIf last Mod 2 <> 0 Then
-                Return True
-            Else
+            ' The longer expansion goes on as if its term at index last were larger, which
+            ' raises the value at an even index and lowers it at an odd one.
+            If last_a = last_b Then
                 Return False
             End If
+            Return (last_a > last_b) = (last Mod 2 = 0)
         End If
     End Operator
 
@@ -309,9 +308,9 @@ Public Class ContinuedFraction
 
             End If
             If n + N1 = 0 Then
-                r3 = New ContinuedFraction(cft1.terms(0) * cft2.terms(0))
+                r3 = New ContinuedFraction(CType(cft1.terms(0) * cft2.terms(0), Rational))
             ElseIf cft2.terms.Count = 1 OrElse cft1.terms.Count = 1 Then
-                r3 = New ContinuedFraction(cft1.r * cft2.r)
+                r3 = New ContinuedFraction(cft1.ToNumDen * cft2.ToNumDen)
             Else
                 ' acp(0..N1 - 1) holds the result terms. Anything past index N1 - 1 comes from
                 ' r3b.
@@ -364,15 +363,15 @@ Public Class ContinuedFraction
                         Dim p2 As BigInteger = num / den
                         acp(m) = New Rational(p2, 1)
 
-                        If sPos = -1 Then
+                        If sPos = -1 AndAlso (x.StartPeriodicPosition > -1 OrElse y.StartPeriodicPosition > -1) Then
                             acq(m) = New Rational(p1.NumToDouble * q1.Den, q1.NumToDouble * p1.Den)
                             For m1 As Integer = 1 To m - 2
                                 ' acq holds each exact complete quotient. When the quotient at m
                                 ' and the one before it equal an earlier pair at m1 and m1 - 1,
                                 ' the expansion repeats from m1 - 1, so the period starts there.
                                 If acq(m) = acq(m1) AndAlso acq(m - 1) = acq(m1 - 1) Then
-                                    ' Keep only terms 0..m, dropping the slots not yet filled.
-                                    ReDim Preserve acp(m)
+                                    ' Keep terms 0..m - 2: the terms at m - 1 and m begin the block again.
+                                    ReDim Preserve acp(m - 2)
                                     sPos = m1 - 1
                                     ' A For limit is read only once, so zeroing N1 and n does not
                                     ' end this loop; Exit For does that. It makes the next loop,
@@ -415,12 +414,12 @@ Public Class ContinuedFraction
                         Dim p2 As BigInteger = num / den
                         acp(m) = New Rational(p2, 1)
 
-                        If sPos = -1 Then
+                        If sPos = -1 AndAlso (x.StartPeriodicPosition > -1 OrElse y.StartPeriodicPosition > -1) Then
                             acq(m) = New Rational(p1.NumToDouble * q1.Den, q1.NumToDouble * p1.Den)
                             For m1 As Integer = 1 To m - 2
                                 If acq(m) = acq(m1) AndAlso acq(m - 1) = acq(m1 - 1) Then
                                     sPos = m1 - 1
-                                    ReDim Preserve acp(m)
+                                    ReDim Preserve acp(m - 2)
                                     N1 = 0
                                     n = 0
                                     Exit For
@@ -488,6 +487,8 @@ Public Class ContinuedFraction
                 cft2 = New ContinuedFraction(-n2)
             Else
                 cft2 = New ContinuedFraction(y.terms)
+                ' One more for the 0 inserted in front below.
+                cft2.StartPeriodicPosition = If(y.StartPeriodicPosition > -1, y.StartPeriodicPosition + 1, -1)
             End If
             ' A leading 0 term gives the reciprocal, [0; b0, b1, ...] = 1/[b0; b1, ...], so x/y is
             ' computed as x·(1/y). The insert changes only cft2's own list.
@@ -577,12 +578,8 @@ Public Class ContinuedFraction
                         acp(1) = New Rational(p2, 1)
                         acq(1) = New Rational(p1.NumToDouble * q1.Den, q1.NumToDouble * p1.Den)
                     Else
-                        Dim num As BigInteger = p1.NumToDouble * q1.Den
-                        Dim den As BigInteger = q1.NumToDouble * p1.Den
-                        Dim p2 As BigInteger = num / den
-                        ' With N1 = 1, acp has only one slot, so it is grown to hold this term.
-                        ReDim Preserve acp(1)
-                        acp(1) = New Rational(p2, 1)
+                        ' With N1 = 1, acp has only one slot, so the rest p1/q1 is expanded in full.
+                        r3b = New ContinuedFraction(p1.NumToDouble * q1.Den, p1.Den * q1.NumToDouble)
                     End If
                 End If
                 For m As Integer = 2 To n
@@ -612,12 +609,12 @@ Public Class ContinuedFraction
                         Dim p2 As BigInteger = num / den
                         acp(m) = New Rational(p2, 1)
 
-                        If sPos = -1 Then
+                        If sPos = -1 AndAlso (x.StartPeriodicPosition > -1 OrElse y.StartPeriodicPosition > -1) Then
                             acq(m) = New Rational(p1.NumToDouble * q1.Den, q1.NumToDouble * p1.Den)
                             For m1 As Integer = 1 To m - 2
                                 If acq(m) = acq(m1) AndAlso acq(m - 1) = acq(m1 - 1) Then
                                     sPos = m1 - 1
-                                    ReDim Preserve acp(m)
+                                    ReDim Preserve acp(m - 2)
                                     N1 = 0
                                     n = 0
                                     Exit For
@@ -648,12 +645,12 @@ Public Class ContinuedFraction
                         Dim p2 As BigInteger = num / den
                         acp(m) = New Rational(p2, 1)
 
-                        If sPos = -1 Then
+                        If sPos = -1 AndAlso (x.StartPeriodicPosition > -1 OrElse y.StartPeriodicPosition > -1) Then
                             acq(m) = New Rational(p1.NumToDouble * q1.Den, q1.NumToDouble * p1.Den)
                             For m1 As Integer = 1 To m - 2
                                 If acq(m) = acq(m1) AndAlso acq(m - 1) = acq(m1 - 1) Then
                                     sPos = m1 - 1
-                                    ReDim Preserve acp(m)
+                                    ReDim Preserve acp(m - 2)
                                     N1 = 0
                                     n = 0
                                     Exit For
@@ -722,7 +719,7 @@ Public Class ContinuedFraction
     ''' </summary>
     Public Overloads Shared Operator -(a As ContinuedFraction) As ContinuedFraction
         Dim terms2 As New List(Of Rational)
-        Dim last As Integer = a.terms.Count - 1
+        Dim last As Integer = a.terms.Count - 1 + a.terms.ExtraCount
         If last = 0 Then
             terms2.Add(-a.terms(0))
         Else

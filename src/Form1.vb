@@ -243,7 +243,7 @@ Public Class Form1
             ' matching. "[1;2,3,4] - [0;1,2]" splits into the two operands, and its middle
             ' character gives "-".
             Dim oper As String = Regex.Match(s, " [-+*/] ").Value
-            Dim [aS]() As String = s.Split(oper)
+            Dim [aS]() As String = Split(s, oper)
             OperandATextBox.Text = [aS](0)
             OperandBTextBox.Text = [aS](1)
             oper = oper.Chars(1)
@@ -493,7 +493,7 @@ Public Class Form1
 
     Private Sub formA_IsOK(canceled As Boolean, cf As ContinuedFraction) Handles formA.IsOK
         If Not canceled AndAlso cf IsNot Nothing Then
-            OperandATextBox.Text = cf.ToString().Split(" = ")(0)
+            OperandATextBox.Text = Split(cf.ToString(), " = ")(0)
         End If
         formA.Hide()
         Me.WindowState = FormWindowState.Minimized
@@ -503,7 +503,7 @@ Public Class Form1
 
     Private Sub formB_IsOK(canceled As Boolean, cf As ContinuedFraction) Handles formB.IsOK
         If Not canceled AndAlso cf IsNot Nothing Then
-            OperandBTextBox.Text = cf.ToString().Split(" = ")(0)
+            OperandBTextBox.Text = Split(cf.ToString(), " = ")(0)
         End If
         formB.Hide()
         Me.WindowState = FormWindowState.Minimized

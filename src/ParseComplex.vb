@@ -536,7 +536,7 @@ Public Class ParseComplex
             Dim iPointPos As Long = InStr(str, (_signoDecimal))
             If iPointPos = 0 Then
                 iPointPos = Len(str)
-            ElseIf iPointPos < Len(str) AndAlso InStr(iPointPos + 1, str, ".") Then
+            ElseIf iPointPos < Len(str) AndAlso InStr(CInt(iPointPos + 1), str, ".") Then
                 Exit Function
             Else
                 ' This converts the 1-based InStr position to a 0-based index. With no point,
