@@ -194,14 +194,6 @@ Public Class Rational
     Public Shared Operator <(a As Rational, b As Rational) As Boolean
         Return Compare(a, b) < 0
     End Operator
-
-    Public Shared Operator >=(a As Rational, b As Rational) As Boolean
-        Return Compare(a, b) >= 0
-    End Operator
-
-    Public Shared Operator <=(a As Rational, b As Rational) As Boolean
-        Return Compare(a, b) <= 0
-    End Operator
 End Class
 
 ''' <summary>
