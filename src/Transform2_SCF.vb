@@ -334,8 +334,8 @@ Public Class Transform2_SCF
             End If
             ' The reserved tokens take the values of the previous terms, computed recursively
             ' without wrapping.
-            If ii > 1 Then bb = bb.Replace("@-1", GetTerm(v, ii - 1, startsPeriodicity, True))
-            If ii > 2 Then bb = bb.Replace("@-2", GetTerm(v, ii - 2, startsPeriodicity, True))
+            If ii > 0 Then bb = bb.Replace("@-1", GetTerm(v, ii - 1, startsPeriodicity, True))
+            If ii > 1 Then bb = bb.Replace("@-2", GetTerm(v, ii - 2, startsPeriodicity, True))
             Dim cmplx As New ParseComplex
             ' The first letter or '@' found is the single variable, bound to the term index i. At
             ' i = 3, (k*2-1)^2 gives 25.

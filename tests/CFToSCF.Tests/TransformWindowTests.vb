@@ -80,6 +80,16 @@ Public Class TransformWindowTests
     End Sub
 
     <Fact>
+    Public Sub FormulaReplacesPreviousTermsFromTheirFirstIndex()
+        Using t = OpenTransform()
+            t.InputATextBox.Text = "1"
+            t.InputBTextBox.Text = "[3,2,@-1 + @-2]"
+            ClickFormula(t)
+            Assert.Equal("3,2,@-1 + @-2 = [3,2,5,5,5,5,5,5,5,5]", t.InputBTextBox.Text)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ExamplesFillBoxesAndShowHelpForEntriesOneAndFour()
         Using t = OpenTransform()
             t.cbExamples.SelectedIndex = 1
