@@ -168,8 +168,10 @@ Public Class ContinuedFraction
                         terms.RemoveAt(t0)
                     End If
                 Else
-                    terms(0) += terms(t0 + 1)
-                    terms.RemoveAt(1)
+                    If t0 + 1 < terms.Count Then
+                        terms(0) += terms(t0 + 1)
+                        terms.RemoveAt(1)
+                    End If
                     terms.RemoveAt(1)
                 End If
                 If StartPeriodicPosition > t0 Then
@@ -442,7 +444,7 @@ Public Class ContinuedFraction
                 r3 = New ContinuedFraction(terms)
             End If
         Catch ex As Exception
-
+            Throw
         End Try
         ' The result counts as recurring when either input is recurring or has a period.
         r3.IsInfinite = x.IsInfinite OrElse y.IsInfinite OrElse x.StartPeriodicPosition > -1 OrElse y.StartPeriodicPosition > -1
@@ -503,7 +505,7 @@ Public Class ContinuedFraction
                 r3 = New ContinuedFraction(-r3.ToNumDen)
             End If
         Catch ex As Exception
-
+            Throw
         End Try
         Return r3
     End Operator
@@ -674,7 +676,7 @@ Public Class ContinuedFraction
 
             End If
         Catch ex As Exception
-
+            Throw
         End Try
         r3.IsInfinite = x.IsInfinite OrElse y.IsInfinite OrElse x.StartPeriodicPosition > -1 OrElse y.StartPeriodicPosition > -1
         r3.StartPeriodicPosition = sPos
@@ -726,6 +728,8 @@ Public Class ContinuedFraction
             Dim r1 As Rational = -1 - a.terms(0)
             Dim n As Rational = a.Continuant(last, 1)
             Dim d As Rational = a.Continuant(last, 1) - a.Continuant(last - 1, 2)
+            ' A fractional part of 1, as in [2; 1], leaves no fraction: -[2; 1] = [-3].
+            If d.IsZero Then Return New ContinuedFraction(r1)
             Dim cf As New ContinuedFraction(n.NumToDouble * d.Den, n.Den * d.NumToDouble)
             terms2.Add(r1)
             terms2.AddRange(cf.terms)

@@ -198,16 +198,17 @@ Public Class Form1
                 ' A lone "n/d" becomes a ContinuedFraction built straight from numerator and
                 ' denominator and returns here, so the periodic and infinite flags are not applied
                 ' to it. A side that BigInteger cannot parse is evaluated by ParseComplex, and the
-                ' numerator of its real part is used.
+                ' numerator and denominator of its real part are used.
                 If InStr(s, "/") Then
                     Dim b() As String = Split(s, "/")
-                    Dim n(1) As Numerics.BigInteger
+                    Dim n(1) As Numerics.BigInteger, d() As Numerics.BigInteger = {1, 1}
                     For c As Integer = 0 To 1
                         If Not Numerics.BigInteger.TryParse(b(c), n(c)) Then
                             Try
                                 Dim pc As New ParseComplex
                                 Dim ccf As Complex = pc.Evaluate(b(c))
                                 n(c) = ccf.pRe.Num
+                                d(c) = ccf.pRe.Den
                             Catch ex As Exception
                                 message = "n/a. Could not parse: " & b(c)
 
@@ -215,7 +216,7 @@ Public Class Form1
                             End Try
                         End If
                     Next
-                    cf = New ContinuedFraction(n(0), n(1))
+                    cf = New ContinuedFraction(n(0) * d(1), n(1) * d(0))
                     Return True
                 Else
                     aRational(i) = Rational.ParseRational(s, Nothing)
@@ -268,8 +269,8 @@ Public Class Form1
                         If opA Is Nothing Then
                             Exit Sub
                         End If
-                        ' The operand cases copy their flags into the shared fields that getMathML
-                        ' reads; the result case leaves them unchanged.
+                        ' Each case copies its infinite flag into the shared field that getMathML
+                        ' reads; only the operand cases copy the period start.
                         IsInfinite = opA.IsInfinite
                         posPeriodic = opA.StartPeriodicPosition
                         ' Only the text before the first "=" is the expansion.
@@ -287,6 +288,7 @@ Public Class Form1
                         If cfResult Is Nothing Then
                             Exit Sub
                         End If
+                        IsInfinite = cfResult.IsInfinite
                         s = cfResult.ToString().Split("=")(0)
                         cf = cfResult
                 End Select

@@ -61,6 +61,9 @@ Public Class ParseComplex
             ' A number must start with a digit, so ".5" is not a number. The exponent may have
             ' spaces after e/E.
             sNum = "(?<num>((\d{1,3}((" & _sSepMigliaia & "\d{3})*(?!\d))(\" & _signoDecimal & "[0-9]+)?)|[\d]{1}[\" & _signoDecimal & "\d]*)([eE](\s*)[-+]?[0-9]+)?)"
+            ' In hexadecimal mode a number still starts with a digit, and the letters a to f are
+            ' digits after it, so "1A" is one number.
+            If curBase = Base.Hexadecimal Then sNum = "(?<num>\d[\da-fA-F]*(\" & _signoDecimal & "[\da-fA-F]+)?)"
             ReNum = New Regex(sNum)
 
             ' A function or constant name followed by a letter or underscore is treated as a
@@ -94,6 +97,8 @@ Public Class ParseComplex
 
     Public Function Evaluate(ByVal vars As Dictionary(Of String, Complex)) As Complex
         Try
+            ' Token reads the variables from the field.
+            Me.vars = vars
             iC = 0
             LP = 0
             RP = 0
@@ -213,7 +218,7 @@ Public Class ParseComplex
     ''' </summary>
     Private Function Token(Optional ByRef sign As Integer = 1) As Complex
         Dim lVal As Double, dVal As Decimal, Reals As Double
-        Dim nvars As Complex = Complex.zero
+        Dim nvars As Complex = Nothing
         Try
             'Manages a possible mode change to decimal, hexadecimal, binary...
             Do While m.Groups("mode").Success
@@ -255,7 +260,7 @@ Public Class ParseComplex
                 End If
             ElseIf m.Groups("num").Success Then
                 If curBase = Base.Decimal Then
-                    If Double.TryParse(m.Value, NumberStyles.Any, cultureInfo, lVal) = False Then
+                    If Double.TryParse(m.Value.Replace(" ", ""), NumberStyles.Any, cultureInfo, lVal) = False Then
                         Throw New Exception(String.Format(Msg10.Num(5), errorAt(iC)))
                     Else
                         nvars = New Complex(lVal)
@@ -291,7 +296,7 @@ Public Class ParseComplex
                 Exit Try
                 'Constants
             ElseIf m.Groups("cnt").Success Then
-                Select Case m.Value
+                Select Case LCase(m.Value)
                     Case "e" : nvars = New Complex(Math.E)
                     Case "pi" : nvars = New Complex(Math.PI)
                 End Select
@@ -321,9 +326,10 @@ Public Class ParseComplex
                 If m.Value = "!" Then
                     If nvars Is Nothing OrElse Not nvars.IsReal Then Throw New Exception(String.Format(Msg10.Num(5), errorAt(iC)))
                     Dim Factorial As Double = nvars.ToDouble
-                    If Factorial <> Math.Floor(Factorial) Then Throw New Exception(String.Format(Msg10.Num(5), errorAt(iC)))
-                    ' This multiplies down from n-1 to 2, so 5! = 5*4*3*2 = 120. Non-integer and
-                    ' complex operands raise an error.
+                    If Factorial <> Math.Floor(Factorial) OrElse Factorial < 0 Then Throw New Exception(String.Format(Msg10.Num(5), errorAt(iC)))
+                    If Factorial = 0 Then Factorial = 1
+                    ' This multiplies down from n-1 to 2, so 5! = 5*4*3*2 = 120 and 0! = 1. Negative,
+                    ' non-integer and complex operands raise an error.
                     For n As Integer = CInt(Factorial - 1) To 2 Step -1
                         Factorial *= n
                     Next n
@@ -334,7 +340,7 @@ Public Class ParseComplex
                 ' A binary logical operator takes the operand already parsed on its left and only
                 ' the next single token on its right, so it binds tighter than * and ^. For
                 ' example, 2*6 and 3 evaluates as 2*(6 and 3) = 4.
-                Dim m_B As Match = m, op As String = m.Value
+                Dim m_B As Match = m, op As String = LCase(m.Value)
                 Advance()
                 If op <> "not" Then 'not requires only one operand
                     If Not nvars.IsReal Then Throw New ArgumentOutOfRangeException
@@ -344,7 +350,7 @@ Public Class ParseComplex
                 Dim nvarsOp As Complex = Token(newsign)
                 If Not nvarsOp.IsReal Then Throw New ArgumentOutOfRangeException()
                 lVal = nvarsOp.pRe.ToDouble
-                Select Case m_B.Value
+                Select Case LCase(m_B.Value)
                     ' Operands pass through CLng, which rounds to the nearest whole number (halves
                     ' to even) before the bit operation, so 1<<4 = 16.
                     Case "<<" : nvars = New Complex(CLng(Reals) << CInt(lVal))  'Shift Left
@@ -436,11 +442,12 @@ Public Class ParseComplex
         Try
             fn = LCase(fn)
             Dim OutOfRange As Boolean = False
-            ' Every function argument is scaled by the angle unit. In degree mode, sin 90 becomes
-            ' sin(1.5708) = 1.
-            If angleMode = AngleModes.degree Then
+            ' The argument of a trigonometric function is scaled by the angle unit. In degree mode,
+            ' sin 90 becomes sin(1.5708) = 1.
+            Dim IsAngle As Boolean = Regex.IsMatch(fn, "^(sin|cos|tan|cot|sec|csc)$")
+            If IsAngle AndAlso angleMode = AngleModes.degree Then
                 cjoA *= New Complex(degree2Radians)
-            ElseIf angleMode = AngleModes.gradian Then
+            ElseIf IsAngle AndAlso angleMode = AngleModes.gradian Then
                 cjoA *= New Complex(centesimal2Rad)
             End If
             ' Dispatch is by name length first. A name not listed leaves the result as Nothing.

@@ -55,6 +55,7 @@ Public Class Transform2_SCF
             ' The first parse is kept in b before cf is passed to the second parse. From here on,
             ' b holds the box labelled "a:" and a holds the box labelled "b:".
             b = New ContinuedFraction(cf.terms, cf.StartPeriodicPosition)
+            b.IsInfinite = cf.IsInfinite
 
             Form1.IsInfinite = False
             Form1.posPeriodic = -1
@@ -132,7 +133,9 @@ Public Class Transform2_SCF
             DisplayMathML(mathml, True)
 
         Catch ex As Exception
-
+            ' No result is left for Accept to send.
+            cf = Nothing
+            tbOperand.Text = ex.Message
         End Try
     End Sub
 

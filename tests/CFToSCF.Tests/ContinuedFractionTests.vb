@@ -50,10 +50,24 @@ Public Class ContinuedFractionTests
     <InlineData("203/520", "/"c, "-1", "-203/520")>
     <InlineData("99305541294/29643538010", "-"c, "50786893789/82197145315", "2303504772278061148/843119100850759835")>
     <InlineData("[1;2,3,4]", "*"c, "-3/7", "-43/70")>
+    <InlineData("1", "-"c, "[2;1]", "-2")>
     Public Sub FiniteOperandsGiveExactValues(a As String, op As Char, b As String, value As String)
         Dim result As ContinuedFraction = Calc(a, op, b)
         Assert.Equal(value, result.ToNumDen().ToString())
         Assert.Equal(-1, result.StartPeriodicPosition)
+    End Sub
+
+    <Fact>
+    Public Sub DividingByZeroThrows()
+        Assert.Throws(Of DivideByZeroException)(Function() New ContinuedFraction(3, 2) / New ContinuedFraction(0, 1))
+    End Sub
+
+    <Fact>
+    Public Sub RemovesATrailingZeroAfterANegativeFirstTerm()
+        Dim cf As New ContinuedFraction(-2, 1)
+        cf.terms.Add(New Rational(0))
+        cf.removeZeros()
+        Assert.Equal("-2", String.Join(",", cf.terms))
     End Sub
 
     <Theory>

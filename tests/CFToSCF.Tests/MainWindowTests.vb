@@ -31,6 +31,7 @@ Public Class MainWindowTests
     <InlineData("1.234", "= 617/500")>
     <InlineData("[0; 1, -2/3]", "= -2" & vbCrLf)>
     <InlineData("2^10/3", "[341; 3]")>
+    <InlineData("1.5/2", "= 3/4")>
     <InlineData("[1,(1,2)]", "[1; (1, 2), 1, 2, 1, 2")>
     <InlineData("pi", "[3; 7, 15, 1, 292")>
     <InlineData("e", "= 2.71828182845905")>

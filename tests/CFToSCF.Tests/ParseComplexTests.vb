@@ -17,6 +17,8 @@ Public Class ParseComplexTests
     <InlineData("2*6 and 3", "4")>
     <InlineData("7 mod 2", "1")>
     <InlineData("1<<4", "16")>
+    <InlineData("NOT 0", "-1")>
+    <InlineData("0!", "1")>
     Public Sub OperatorsFollowPrecedenceAndStayExact(expression As String, value As String)
         Dim z As Complex = Evaluate(expression)
         Assert.True(z.IsReal)
@@ -34,11 +36,15 @@ Public Class ParseComplexTests
     <InlineData("abs(-3)", 3.0)>
     <InlineData("floor(2.7)+sign(-5)", 1.0)>
     <InlineData("&deg sin 30", 0.5)>
+    <InlineData("&deg sqrt(16)", 4.0)>
+    <InlineData("cos(Pi)", -1.0)>
+    <InlineData("&h 1A", 26.0)>
     Public Sub FunctionsGiveTheirStandardValues(expression As String, value As Double)
         Try
             Assert.Equal(value, Evaluate(expression).ToDouble(), 12)
         Finally
             Global10.angleMode = Global10.AngleModes.radians
+            Global10.curBase = Global10.Base.Decimal
         End Try
     End Sub
 
@@ -53,6 +59,8 @@ Public Class ParseComplexTests
         parser.vars.Add("k", New Complex(3.0))
         parser.Evaluate("(k*2-1)^2")
         Assert.Equal("25", parser.Evaluate(parser.vars).pRe.ToStringBigInteger())
+        Dim other As New Dictionary(Of String, Complex) From {{"k", New Complex(1.0)}}
+        Assert.Equal("1", parser.Evaluate(other).pRe.ToStringBigInteger())
     End Sub
 
     <Theory>
@@ -60,6 +68,8 @@ Public Class ParseComplexTests
     <InlineData("2+$", "Found an unknown or illegal token: 2+ [ $")>
     <InlineData("2 $ 3", "n/a: missing an operator")>
     <InlineData("(2+3", "Missing a matching ')'.")>
+    <InlineData("(2+)", "Found an unknown or illegal token: (2+ [ ) ]")>
+    <InlineData("(-2)!", "Found an unknown or illegal token: (-2) [ ! ]")>
     <InlineData("2+y", "y")>
     Public Sub ErrorsComeFromMsg10(expression As String, message As String)
         Assert.Contains(message, Assert.ThrowsAny(Of Exception)(Function() Evaluate(expression)).Message)
