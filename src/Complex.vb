@@ -3,20 +3,20 @@
 ''' powers stay exact; the other powers and the functions go through System.Numerics.Complex.
 ''' </summary>
 Public Class Complex
-    Public pRe As Rational_B
-    Public pIm As Rational_B
+    Public pRe As Rational
+    Public pIm As Rational
 
     Public Sub New(re As Double)
         Me.New(re, 0.0)
     End Sub
 
     Public Sub New(re As Double, im As Double)
-        Me.New(New Rational_B(re), New Rational_B(im))
+        Me.New(New Rational(re), New Rational(im))
     End Sub
 
     Public Sub New(re As Rational, im As Rational)
-        pRe = New Rational_B(re)
-        pIm = New Rational_B(im)
+        pRe = re
+        pIm = im
     End Sub
 
     Public Sub New(z As Complex)
@@ -58,8 +58,8 @@ Public Class Complex
     End Function
 
     Public Sub opChgSgn()
-        pRe = New Rational_B(-pRe)
-        pIm = New Rational_B(-pIm)
+        pRe = -pRe
+        pIm = -pIm
     End Sub
 
     Public Function opAbs() As Complex

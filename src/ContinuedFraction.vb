@@ -100,7 +100,7 @@ Public Class ContinuedFraction
     ''' </summary>
     Public Sub getTerms()
         Dim quotient, remainder As BigInteger
-        Dim p As BigInteger = Me.r.NumToDouble
+        Dim p As BigInteger = Me.r.Num
         Dim q As BigInteger = Me.r.Den
         Do
             quotient = BigInteger.DivRem(p, q, remainder)
@@ -357,8 +357,8 @@ Public Class ContinuedFraction
                         End If
                     End If
                     If N1 > m Then
-                        Dim num As BigInteger = p1.NumToDouble * q1.Den
-                        Dim den As BigInteger = q1.NumToDouble * p1.Den
+                        Dim num As BigInteger = p1.Num * q1.Den
+                        Dim den As BigInteger = q1.Num * p1.Den
                         ' BigInteger division truncates, so for a positive quotient p2 is its
                         ' integer part, which is the next result term. The exact p1/q1 goes into
                         ' acq.
@@ -366,7 +366,7 @@ Public Class ContinuedFraction
                         acp(m) = New Rational(p2, 1)
 
                         If sPos = -1 AndAlso (x.StartPeriodicPosition > -1 OrElse y.StartPeriodicPosition > -1) Then
-                            acq(m) = New Rational(p1.NumToDouble * q1.Den, q1.NumToDouble * p1.Den)
+                            acq(m) = New Rational(p1.Num * q1.Den, q1.Num * p1.Den)
                             For m1 As Integer = 1 To m - 2
                                 ' acq holds each exact complete quotient. When the quotient at m
                                 ' and the one before it equal an earlier pair at m1 and m1 - 1,
@@ -391,7 +391,7 @@ Public Class ContinuedFraction
                     Else
                         ' At m = N1 acp has no slot left. The remaining exact value p1/q1 is
                         ' expanded in full, and its terms are appended after acp.
-                        r3b = New ContinuedFraction(p1.NumToDouble * q1.Den, p1.Den * q1.NumToDouble)
+                        r3b = New ContinuedFraction(p1.Num * q1.Den, p1.Den * q1.Num)
                     End If
                 Next
                 ' From n + 1 on, cft1 has no more terms. Its continuants stay fixed at
@@ -411,13 +411,13 @@ Public Class ContinuedFraction
                            cft1.Continuant(n - 1, 2) * cft2.Continuant(m - 1, 2)) * ContinuedFraction.Continuant(m - 1, 1, acp)
                     End If
                     If N1 > m Then
-                        Dim num As BigInteger = p1.NumToDouble * q1.Den
-                        Dim den As BigInteger = q1.NumToDouble * p1.Den
+                        Dim num As BigInteger = p1.Num * q1.Den
+                        Dim den As BigInteger = q1.Num * p1.Den
                         Dim p2 As BigInteger = num / den
                         acp(m) = New Rational(p2, 1)
 
                         If sPos = -1 AndAlso (x.StartPeriodicPosition > -1 OrElse y.StartPeriodicPosition > -1) Then
-                            acq(m) = New Rational(p1.NumToDouble * q1.Den, q1.NumToDouble * p1.Den)
+                            acq(m) = New Rational(p1.Num * q1.Den, q1.Num * p1.Den)
                             For m1 As Integer = 1 To m - 2
                                 If acq(m) = acq(m1) AndAlso acq(m - 1) = acq(m1 - 1) Then
                                     sPos = m1 - 1
@@ -432,7 +432,7 @@ Public Class ContinuedFraction
                             Exit For
                         End If
                     Else
-                        r3b = New ContinuedFraction(p1.NumToDouble * q1.Den, p1.Den * q1.NumToDouble)
+                        r3b = New ContinuedFraction(p1.Num * q1.Den, p1.Den * q1.Num)
                     End If
                 Next
 
@@ -574,14 +574,14 @@ Public Class ContinuedFraction
                     Dim p1 As Rational = cft1.terms(1) * cft2.terms(1)
                     Dim q1 As Rational = cft1.terms(1) + cft2.terms(1)
                     If N1 > 1 Then
-                        Dim num As BigInteger = p1.NumToDouble * q1.Den
-                        Dim den As BigInteger = q1.NumToDouble * p1.Den
+                        Dim num As BigInteger = p1.Num * q1.Den
+                        Dim den As BigInteger = q1.Num * p1.Den
                         Dim p2 As BigInteger = num / den
                         acp(1) = New Rational(p2, 1)
-                        acq(1) = New Rational(p1.NumToDouble * q1.Den, q1.NumToDouble * p1.Den)
+                        acq(1) = New Rational(p1.Num * q1.Den, q1.Num * p1.Den)
                     Else
                         ' With N1 = 1, acp has only one slot, so the rest p1/q1 is expanded in full.
-                        r3b = New ContinuedFraction(p1.NumToDouble * q1.Den, p1.Den * q1.NumToDouble)
+                        r3b = New ContinuedFraction(p1.Num * q1.Den, p1.Den * q1.Num)
                     End If
                 End If
                 For m As Integer = 2 To n
@@ -606,13 +606,13 @@ Public Class ContinuedFraction
                         End If
                     End If
                     If N1 > m Then
-                        Dim num As BigInteger = p1.NumToDouble * q1.Den
-                        Dim den As BigInteger = q1.NumToDouble * p1.Den
+                        Dim num As BigInteger = p1.Num * q1.Den
+                        Dim den As BigInteger = q1.Num * p1.Den
                         Dim p2 As BigInteger = num / den
                         acp(m) = New Rational(p2, 1)
 
                         If sPos = -1 AndAlso (x.StartPeriodicPosition > -1 OrElse y.StartPeriodicPosition > -1) Then
-                            acq(m) = New Rational(p1.NumToDouble * q1.Den, q1.NumToDouble * p1.Den)
+                            acq(m) = New Rational(p1.Num * q1.Den, q1.Num * p1.Den)
                             For m1 As Integer = 1 To m - 2
                                 If acq(m) = acq(m1) AndAlso acq(m - 1) = acq(m1 - 1) Then
                                     sPos = m1 - 1
@@ -628,7 +628,7 @@ Public Class ContinuedFraction
                             Exit For
                         End If
                     Else
-                        r3b = New ContinuedFraction(p1.NumToDouble * q1.Den, p1.Den * q1.NumToDouble)
+                        r3b = New ContinuedFraction(p1.Num * q1.Den, p1.Den * q1.Num)
                     End If
                 Next
                 For m As Integer = n + 1 To N1
@@ -642,13 +642,13 @@ Public Class ContinuedFraction
                         q1 = cft1.Continuant(n, 1) * cft2.Continuant(m, 1) * ContinuedFraction.Continuant(m - 2, 2, acp) - ((cft1.Continuant(n - 1, 2) * cft2.Continuant(m, 1) + cft2.Continuant(m - 1, 2) * cft1.Continuant(n, 1)) * ContinuedFraction.Continuant(m - 1, 1, acp))
                     End If
                     If N1 > m Then
-                        Dim num As BigInteger = p1.NumToDouble * q1.Den
-                        Dim den As BigInteger = q1.NumToDouble * p1.Den
+                        Dim num As BigInteger = p1.Num * q1.Den
+                        Dim den As BigInteger = q1.Num * p1.Den
                         Dim p2 As BigInteger = num / den
                         acp(m) = New Rational(p2, 1)
 
                         If sPos = -1 AndAlso (x.StartPeriodicPosition > -1 OrElse y.StartPeriodicPosition > -1) Then
-                            acq(m) = New Rational(p1.NumToDouble * q1.Den, q1.NumToDouble * p1.Den)
+                            acq(m) = New Rational(p1.Num * q1.Den, q1.Num * p1.Den)
                             For m1 As Integer = 1 To m - 2
                                 If acq(m) = acq(m1) AndAlso acq(m - 1) = acq(m1 - 1) Then
                                     sPos = m1 - 1
@@ -663,7 +663,7 @@ Public Class ContinuedFraction
                             Exit For
                         End If
                     Else
-                        r3b = New ContinuedFraction(p1.NumToDouble * q1.Den, p1.Den * q1.NumToDouble)
+                        r3b = New ContinuedFraction(p1.Num * q1.Den, p1.Den * q1.Num)
                     End If
                 Next
 
@@ -730,7 +730,7 @@ Public Class ContinuedFraction
             Dim d As Rational = a.Continuant(last, 1) - a.Continuant(last - 1, 2)
             ' A fractional part of 1, as in [2; 1], leaves no fraction: -[2; 1] = [-3].
             If d.IsZero Then Return New ContinuedFraction(r1)
-            Dim cf As New ContinuedFraction(n.NumToDouble * d.Den, n.Den * d.NumToDouble)
+            Dim cf As New ContinuedFraction(n.Num * d.Den, n.Den * d.Num)
             terms2.Add(r1)
             terms2.AddRange(cf.terms)
         End If
@@ -804,8 +804,8 @@ Public Class ContinuedFraction
         Dim n As Integer = terms.Count + terms.ExtraCount
         Dim r1 As Rational = Continuant(n, 0)
         Dim r2 As Rational = Continuant(n - 1, 1)
-        Dim num As BigInteger = r1.Num * r2.Denom
-        Dim den As BigInteger = r1.Denom * r2.Num
+        Dim num As BigInteger = r1.Num * r2.Den
+        Dim den As BigInteger = r1.Den * r2.Num
         Dim gcd As BigInteger = BigInteger.GreatestCommonDivisor(num, den)
         Return New Rational(num / gcd, den / gcd)
     End Function
@@ -814,8 +814,8 @@ Public Class ContinuedFraction
         Dim n As Integer = terms.Count + terms.ExtraCount
         Dim r1 As Rational = Continuant(n, 0)
         Dim r2 As Rational = Continuant(n - 1, 1)
-        Dim num As BigInteger = r1.Num * r2.Denom
-        Dim den As BigInteger = r1.Denom * r2.Num
+        Dim num As BigInteger = r1.Num * r2.Den
+        Dim den As BigInteger = r1.Den * r2.Num
         Dim gcd As BigInteger = BigInteger.GreatestCommonDivisor(num, den)
         Dim r3 As New Rational(num / gcd, den / gcd)
         Return r3.ToDouble
@@ -841,7 +841,7 @@ Public Class ContinuedFraction
         Dim recurring As String = IIf(IsInfinite, ",...", "")
         n = $"[{n}{recurring}] = "
         Dim r2 As Rational = ToNumDen()
-        n &= r2.ToStringBigInteger & " = "
+        n &= r2.ToString & " = "
         ' An integer value has no mixed-number part.
         If Not r2.Den.IsOne Then
             Dim i As BigInteger

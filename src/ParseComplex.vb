@@ -269,8 +269,8 @@ Public Class ParseComplex
                     If TryParseHexDecOctBinBaseNum(m.Value, dVal) = False Then
                         Throw New Exception(String.Format(Msg10.Num(5), errorAt(iC)))
                     Else
-                        Dim nR As New Rational_B(CDbl(dVal))
-                        nvars = New Complex(nR, New Rational_B(0.0))
+                        Dim nR As New Rational(CDbl(dVal))
+                        nvars = New Complex(nR, New Rational(0.0))
                     End If
                 End If
                 Advance()
@@ -512,8 +512,8 @@ Public Class ParseComplex
                 Case 2
                     Select Case fn
                         Case "ln" : EvalFn = Complex.opLn(cjoA)
-                        Case "im" : EvalFn = New Complex(New Rational_B(0.0), cjoA.pIm) 'imaginary part
-                        Case "re" : EvalFn = New Complex(cjoA.pRe, New Rational_B(0.0)) 'Real part
+                        Case "im" : EvalFn = New Complex(New Rational(0.0), cjoA.pIm) 'imaginary part
+                        Case "re" : EvalFn = New Complex(cjoA.pRe, New Rational(0.0)) 'Real part
                     End Select
             End Select
             ' floor, round and sign compute from the real part first, then reject a non-zero

@@ -40,24 +40,6 @@ Public Class Rational
         Den = r.Den
     End Sub
 
-    ''' <summary>
-    ''' Same value as Den.
-    ''' </summary>
-    Public ReadOnly Property Denom As BigInteger
-        Get
-            Return Den
-        End Get
-    End Property
-
-    ''' <summary>
-    ''' The numerator itself, a BigInteger, whatever the name says.
-    ''' </summary>
-    Public ReadOnly Property NumToDouble As BigInteger
-        Get
-            Return Num
-        End Get
-    End Property
-
     Public ReadOnly Property IsZero As Boolean
         Get
             Return Num.IsZero
@@ -83,10 +65,6 @@ Public Class Rational
     End Function
 
     Public Overrides Function ToString() As String
-        Return ToStringBigInteger()
-    End Function
-
-    Public Function ToStringBigInteger() As String
         If Den.IsOne Then Return Num.ToString()
         Return Num.ToString() & "/" & Den.ToString()
     End Function
@@ -194,17 +172,4 @@ Public Class Rational
     Public Shared Operator <(a As Rational, b As Rational) As Boolean
         Return Compare(a, b) < 0
     End Operator
-End Class
-
-''' <summary>
-''' The same exact rational, under the name that ParseComplex and Complex use.
-''' </summary>
-Public Class Rational_B : Inherits Rational
-    Public Sub New(db As Double)
-        MyBase.New(db)
-    End Sub
-
-    Public Sub New(rtnl As Rational)
-        MyBase.New(rtnl)
-    End Sub
 End Class

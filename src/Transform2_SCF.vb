@@ -107,7 +107,7 @@ Public Class Transform2_SCF
             ' CalculateGCF takes numerators first and addends second. So a (the "b:" box) supplies
             ' the numerators and b supplies the addends, matching x = a0 + b0/(a1 + b1/(...)).
             Dim GCF As Rational = CalculateGCF(a.terms.ToArray, b.terms.ToArray)
-            tbDblGCF.Text = "= " & GCF.NumToDouble.ToString(CalcSettings.Culture) &
+            tbDblGCF.Text = "= " & GCF.Num.ToString(CalcSettings.Culture) &
                 "/" & GCF.Den.ToString(CalcSettings.Culture) & "= " & GCF.ToDouble.ToString(CalcSettings.Culture)
 
 
@@ -347,7 +347,7 @@ Public Class Transform2_SCF
                 cmplx.vars.Add(mtch.Value, New Complex(CDbl(i)))
             End If
             cmplx.Evaluate(bb)
-            strB = (cmplx.Evaluate(cmplx.vars).pRe.ToStringBigInteger()).Replace(" ", "")
+            strB = (cmplx.Evaluate(cmplx.vars).pRe.ToString()).Replace(" ", "")
 
         Catch ex As Exception
             WebView21.NavigateToString(ex.Message)

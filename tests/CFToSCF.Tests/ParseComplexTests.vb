@@ -22,7 +22,7 @@ Public Class ParseComplexTests
     Public Sub OperatorsFollowPrecedenceAndStayExact(expression As String, value As String)
         Dim z As Complex = Evaluate(expression)
         Assert.True(z.IsReal)
-        Assert.Equal(value, z.pRe.ToStringBigInteger())
+        Assert.Equal(value, z.pRe.ToString())
     End Sub
 
     <Theory>
@@ -51,16 +51,16 @@ Public Class ParseComplexTests
     <Fact>
     Public Sub ComplexValuesAndVariables()
         Dim z As Complex = Evaluate("(1+2i)*(3-i)")
-        Assert.Equal("5", z.pRe.ToStringBigInteger())
-        Assert.Equal("5", z.pIm.ToStringBigInteger())
+        Assert.Equal("5", z.pRe.ToString())
+        Assert.Equal("5", z.pIm.ToString())
         Assert.Equal(-1.0, Evaluate("i^2").ToDouble(), 12)
         Assert.Equal(Math.Sqrt(2), Evaluate("abs(1+i)").ToDouble(), 12)
         Dim parser As New ParseComplex
         parser.vars.Add("k", New Complex(3.0))
         parser.Evaluate("(k*2-1)^2")
-        Assert.Equal("25", parser.Evaluate(parser.vars).pRe.ToStringBigInteger())
+        Assert.Equal("25", parser.Evaluate(parser.vars).pRe.ToString())
         Dim other As New Dictionary(Of String, Complex) From {{"k", New Complex(1.0)}}
-        Assert.Equal("1", parser.Evaluate(other).pRe.ToStringBigInteger())
+        Assert.Equal("1", parser.Evaluate(other).pRe.ToString())
     End Sub
 
     <Theory>
