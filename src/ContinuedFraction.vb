@@ -310,7 +310,7 @@ Public Class ContinuedFraction
 
             End If
             If n + N1 = 0 Then
-                r3 = New ContinuedFraction(CType(cft1.terms(0) * cft2.terms(0), Rational))
+                r3 = New ContinuedFraction(cft1.terms(0) * cft2.terms(0))
             ElseIf cft2.terms.Count = 1 OrElse cft1.terms.Count = 1 Then
                 r3 = New ContinuedFraction(cft1.ToNumDen * cft2.ToNumDen)
             Else
@@ -697,7 +697,7 @@ Public Class ContinuedFraction
     ''' Multiplying even-index terms by c and dividing odd-index terms by c scales the value by c:
     ''' [1; 2]·3 = [3; 2/3] = 4.5. A zero factor gives [0].
     ''' </summary>
-    Public Shared Operator *(a As ContinuedFraction, rtnl As Rational)
+    Public Shared Operator *(a As ContinuedFraction, rtnl As Rational) As ContinuedFraction
         Dim terms2 As New List(Of Rational)
         If rtnl.IsZero OrElse a.IsZero Then
             terms2.Add(New Rational(0))

@@ -310,7 +310,7 @@ Public Class Form1
     ''' and "+..." is added when the expansion is infinite. As a side effect it reads and resets the
     ''' shared posPeriodic and can set IsInfinite.
     ''' </summary>
-    Public Shared Function getMathML(s2 As String, cf As ContinuedFraction, Optional a() As Rational = Nothing)
+    Public Shared Function getMathML(s2 As String, cf As ContinuedFraction, Optional a() As Rational = Nothing) As String
         If InStr(s2, "...") Then
             IsInfinite = True
         End If

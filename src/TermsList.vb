@@ -16,7 +16,7 @@ Public Class TermsList : Inherits List(Of Rational)
         Me.posPeriodic = startPeriodicPosition
     End Sub
 
-    Default Public Overloads Property Items(ByVal index As Integer) As Object
+    Default Public Overloads Property Items(ByVal index As Integer) As Rational
         Get
             If index < Me.Count Then
                 Return Me.Item(index)
@@ -32,11 +32,11 @@ Public Class TermsList : Inherits List(Of Rational)
                 Return Me.Item(i)
             End If
         End Get
-        Set(value As Object)
-            Me.Item(index) = CType(value, Rational)
+        Set(value As Rational)
+            Me.Item(index) = value
         End Set
     End Property
-    Public ReadOnly Property ExtraCount()
+    Public ReadOnly Property ExtraCount As Integer
         Get
             Dim n As Integer = 0
             ' Only a periodic list reports 10 extra readable terms; otherwise 0.
