@@ -18,7 +18,7 @@ Public Class ParseComplex
     ''' </summary>
     Private Shared cultureInfo As New CultureInfo("en-US")
 
-    Private sNum As String, ReNum As Regex, ReFn As Regex, ReTot As Regex, ReSubstitute As Regex
+    Private sNum As String, ReNum As Regex, ReTot As Regex
     Private m As Match, mc() As Match, mc1 As MatchCollection, iC As Integer, LP As Integer, RP As Integer
     Public Sub New()
         Initialize()
@@ -166,10 +166,8 @@ Public Class ParseComplex
         Dim lSign As Integer = 1
         Try
             Pow = Token(lSign)
-            Dim lOptor As Char
             ' Powers are evaluated left to right, so 2^3^2 gives (2^3)^2 = 64.
             Do While InStr("^", m.Value)
-                lOptor = CChar(m.Value)
                 Advance()
                 Dim pwSign As Integer = 1
                 Dim Pw As Complex = Token(pwSign)
@@ -183,15 +181,12 @@ Public Class ParseComplex
         ' The sign is applied after the power, so -2^2 gives -4.
         If lSign = -1 Then
             Pow = -Pow
-        Else
-            Pow = Pow
         End If
     End Function
 
     'Insert operator to the current position in the array
-    Private Sub InsertOptor(ByVal sOptor As Object)
+    Private Sub InsertOptor(ByVal sOptor As String)
         Dim i As Integer
-        Dim nToken As String
         ' The array grows by one and later tokens shift right, so the inserted operator becomes
         ' the current token without advancing iC.
         ReDim Preserve mc(mc.Length)
@@ -200,9 +195,8 @@ Public Class ParseComplex
             mc(i) = mc(i - 1)
         Next i
         'Insert the operator as a match
-        nToken = CStr(sOptor)
         ' Only * and ^ are recognised here. Any other string gives a failed match.
-        m = Regex.Match(nToken, "(?<op>[*\^])")
+        m = Regex.Match(sOptor, "(?<op>[*\^])")
         mc(iC) = m
 
     End Sub
@@ -427,11 +421,11 @@ Public Class ParseComplex
         errorAt = ""
         Try
             For i = 0 To iErr - 1
-                errorAt += CStr(mc1.Item(i).ToString())
+                errorAt += mc1.Item(i).ToString()
             Next
-            errorAt += " [ " & CStr(mc1.Item(i).ToString) & " ] "
+            errorAt += " [ " & mc1.Item(i).ToString & " ] "
             For i = i + 1 To mc1.Count - 2 'Discard end '\e' matching
-                errorAt = errorAt & CStr(mc1.Item(i).ToString())
+                errorAt = errorAt & mc1.Item(i).ToString()
             Next
         Catch
         End Try
@@ -537,13 +531,13 @@ Public Class ParseComplex
                 Case Base.Binary : [sToP] = "[^.01]" : lBase = 2   '(bin)
             End Select
             ' A two-character prefix such as "&h" is dropped before parsing.
-            str = CStr(IIf(str.Chars(0) = "&", Mid(str, 3), str))
+            str = If(str.Chars(0) = "&", Mid(str, 3), str)
             '[\d]{1}[\.\d]* --->DoNot use .xx as number, written as 0.xx
             If Regex.IsMatch(str, "(?i)" & [sToP] & "(?-i)") Then Exit Function
-            Dim iPointPos As Long = InStr(str, (_signoDecimal))
+            Dim iPointPos As Integer = InStr(str, _signoDecimal)
             If iPointPos = 0 Then
                 iPointPos = Len(str)
-            ElseIf iPointPos < Len(str) AndAlso InStr(CInt(iPointPos + 1), str, ".") Then
+            ElseIf iPointPos < Len(str) AndAlso InStr(iPointPos + 1, str, ".") Then
                 Exit Function
             Else
                 ' This converts the 1-based InStr position to a 0-based index. With no point,
@@ -551,17 +545,17 @@ Public Class ParseComplex
                 iPointPos -= 1
             End If
             Dim conv As Long = 0
-            For i As Long = 0 To Len(str) - 1
-                If i <> iPointPos AndAlso Not Long.TryParse(CStr(str.Chars(CInt(i))), conv) Then
+            For i As Integer = 0 To Len(str) - 1
+                If i <> iPointPos AndAlso Not Long.TryParse(CStr(str.Chars(i)), conv) Then
                     ' Letters map by ASCII code: A is 65-55 = 10 and F is 15.
-                    conv = Asc(UCase(str.Chars(CInt(i)))) - 55
+                    conv = Asc(UCase(str.Chars(i))) - 55
                 End If
                 If (i < iPointPos) Then 'integer part
                     lIntg = lIntg * lBase + conv
                 ElseIf i > iPointPos Then 'decimal part
                     ' For hex "1A.8", the integer part is 1*16+10 = 26 and the fraction is 8/16 =
                     ' 0.5, giving 26.5.
-                    lDecm = lDecm + conv / (lBase ^ CDbl(i - iPointPos))
+                    lDecm = lDecm + conv / (lBase ^ (i - iPointPos))
                 End If
             Next
             result = New Decimal(lIntg) + New Decimal(lDecm)
