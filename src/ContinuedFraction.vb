@@ -270,22 +270,17 @@ Public Class ContinuedFraction
             Dim cft2 As ContinuedFraction = Nothing
             s1 = x.Sign
             s2 = y.Sign
-            Dim s As Integer = s1 * s2
             ' Signs are taken out first. A negative operand is rebuilt from its negated value so
             ' both magnitudes are non-negative, and the sign goes back on at the end.
             If s1 = -1 Then
-                Dim numDen1 As Rational = x.ToNumDen
-
-                cft1 = New ContinuedFraction(-numDen1)
+                cft1 = New ContinuedFraction(-x.ToNumDen)
             Else
                 cft1 = New ContinuedFraction(x.terms)
             End If
             ' The terms constructor does not set the period start, so it is copied here.
             cft1.StartPeriodicPosition = x.StartPeriodicPosition
             If s2 = -1 Then
-                Dim numDen2 As Rational = y.ToNumDen
-
-                cft2 = New ContinuedFraction(-numDen2)
+                cft2 = New ContinuedFraction(-y.ToNumDen)
             Else
                 cft2 = New ContinuedFraction(y.terms)
             End If
@@ -477,16 +472,12 @@ Public Class ContinuedFraction
             End If
             Dim s As Integer = s1 * s2
             If s1 = -1 Then
-                Dim n1 As Rational = x.ToNumDen
-
-                cft1 = New ContinuedFraction(-n1)
+                cft1 = New ContinuedFraction(-x.ToNumDen)
             Else
                 cft1 = New ContinuedFraction(x.ToNumDen)
             End If
             If s2 = -1 Then
-                Dim n2 As Rational = y.ToNumDen
-
-                cft2 = New ContinuedFraction(-n2)
+                cft2 = New ContinuedFraction(-y.ToNumDen)
             Else
                 cft2 = New ContinuedFraction(y.terms)
                 ' One more for the 0 inserted in front below.
@@ -755,7 +746,7 @@ Public Class ContinuedFraction
                     r(0) = New Rational(1)
                 End If
                 If i = 1 Then
-                    r(1) = terms(0 + j)
+                    r(1) = terms(j)
                 End If
                 If i = n AndAlso n < 2 Then
                     Return r(n)
@@ -783,7 +774,7 @@ Public Class ContinuedFraction
                     r(0) = New Rational(1)
                 End If
                 If i = 1 Then
-                    r(1) = c(0 + j)
+                    r(1) = c(j)
                 End If
                 If i = n AndAlso n < 2 Then
                     Return r(n)
@@ -837,7 +828,6 @@ Public Class ContinuedFraction
                 n &= IIf(i = 0, "; ", ", ")
             End If
         Next
-        Dim r1 As Rational = ToNumDen()
         Dim recurring As String = IIf(IsInfinite, ",...", "")
         n = $"[{n}{recurring}] = "
         Dim r2 As Rational = ToNumDen()

@@ -161,7 +161,7 @@ Public Class Form1
         ' "1,2,3" parse alike.
         s = s.Replace(";", ",")
         ' Any "..." marks the input as infinite before the ", ..." tail is stripped below.
-        IsInfinite = IIf(s.IndexOf("...") > -1, True, False)
+        IsInfinite = s.IndexOf("...") > -1
 
         'Remove the comma(:) followed by any further periods(.)
         s = Regex.Replace(s, ",\s*\.+\s*", "")
@@ -248,7 +248,7 @@ Public Class Form1
             OperandATextBox.Text = [aS](0)
             OperandBTextBox.Text = [aS](1)
             oper = oper.Chars(1)
-            For i As Integer = 0 To 3
+            For i As Integer = 0 To vOp.Length - 1
                 If oper = vOp(i) Then
                     ' The click runs setOperator through the handler added in Form1_Load.
                     vButton(i).PerformClick()
@@ -551,10 +551,9 @@ Public Class Form1
         Await WebView21.EnsureCoreWebView2Async(Nothing, Nothing)
 
         vButton = {Button1, Button2, Button3, Button4}
-        ReDim bg(3), fg(3)
         bg = {My.Resources.plusRed, My.Resources.subsRed, My.Resources.prodRed, My.Resources.divRed}
         fg = {My.Resources.plus, My.Resources.subs, My.Resources.prod, My.Resources.div}
-        For i As Integer = 0 To 3
+        For i As Integer = 0 To vButton.Length - 1
             vButton(i).Text = ""
         Next
         For i As Integer = 0 To vButton.Length - 1

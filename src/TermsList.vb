@@ -7,11 +7,11 @@ Public Class TermsList : Inherits List(Of Rational)
         MyBase.New
     End Sub
     Public Sub New(ByVal terms As List(Of Rational))
-        MyBase.new
+        MyBase.New
         Me.AddRange(terms)
     End Sub
     Public Sub New(ByVal terms As List(Of Rational), ByVal startPeriodicPosition As Integer)
-        MyBase.new
+        MyBase.New
         Me.AddRange(terms)
         Me.posPeriodic = startPeriodicPosition
     End Sub
@@ -22,7 +22,6 @@ Public Class TermsList : Inherits List(Of Rational)
                 Return Me.Item(index)
             Else
                 '   last part -- terms list must have posPeriodic > -1 to allow the next:
-                Dim pos = posPeriodic
                 Dim i As Integer = index
                 If (i >= Me.Count - 1) Then
                     ' Wraps into the repeating part. With Count 5 and posPeriodic 2, index 7 gives

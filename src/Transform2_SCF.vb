@@ -11,7 +11,6 @@ Public Class Transform2_SCF
     Dim cf As ContinuedFraction = Nothing
     Dim b As ContinuedFraction = Nothing
     Dim a As ContinuedFraction = Nothing
-    Dim sCf As String = ""
 
 
     Public Event IsOK(canceled As Boolean, cf As ContinuedFraction)
@@ -28,8 +27,6 @@ Public Class Transform2_SCF
     ''' </summary>
     Private Sub btnAccept_Click(sender As Object, e As EventArgs) Handles btnAccept.Click
         RaiseEvent IsOK(False, cf)
-        Exit Sub
-
     End Sub
 
     Private Sub btnTransform_Click(sender As Object, e As EventArgs) Handles btnTransform.Click
@@ -344,7 +341,7 @@ Public Class Transform2_SCF
             ' i = 3, (k*2-1)^2 gives 25.
             Dim mtch As Match = Regex.Match(bb, "[a-zA-Z@]")
             If mtch.Success Then
-                cmplx.vars.Add(mtch.Value, New Complex(CDbl(i)))
+                cmplx.vars.Add(mtch.Value, New Complex(i))
             End If
             cmplx.Evaluate(bb)
             strB = (cmplx.Evaluate(cmplx.vars).pRe.ToString()).Replace(" ", "")
