@@ -26,7 +26,7 @@ Partial Class Form1
         OperandATextBox = New TextBox()
         OperandBTextBox = New TextBox()
         OperandBLabel = New Label()
-        lableOperator = New Label()
+        OperatorLabel = New Label()
         btnCalculate = New Button()
         tbResult = New TextBox()
         cbExamples = New ComboBox()
@@ -87,15 +87,15 @@ Partial Class Form1
         OperandBLabel.TabIndex = 8
         OperandBLabel.Text = "Operand B:"
         ' 
-        ' lableOperator
+        ' OperatorLabel
         ' 
-        lableOperator.AutoSize = True
-        lableOperator.Location = New Point(4, 97)
-        lableOperator.Margin = New Padding(4, 0, 4, 0)
-        lableOperator.Name = "lableOperator"
-        lableOperator.Size = New Size(76, 21)
-        lableOperator.TabIndex = 3
-        lableOperator.Text = "Operator:"
+        OperatorLabel.AutoSize = True
+        OperatorLabel.Location = New Point(4, 97)
+        OperatorLabel.Margin = New Padding(4, 0, 4, 0)
+        OperatorLabel.Name = "OperatorLabel"
+        OperatorLabel.Size = New Size(76, 21)
+        OperatorLabel.TabIndex = 3
+        OperatorLabel.Text = "Operator:"
         ' 
         ' btnCalculate
         ' 
@@ -281,7 +281,7 @@ Partial Class Form1
         Controls.Add(Label4)
         Controls.Add(cbExamples)
         Controls.Add(btnCalculate)
-        Controls.Add(lableOperator)
+        Controls.Add(OperatorLabel)
         Controls.Add(OperandBTextBox)
         Controls.Add(OperandBLabel)
         Controls.Add(OperandATextBox)
@@ -305,7 +305,7 @@ Partial Class Form1
     Friend WithEvents OperandATextBox As TextBox
     Friend WithEvents OperandBTextBox As TextBox
     Friend WithEvents OperandBLabel As Label
-    Friend WithEvents lableOperator As Label
+    Friend WithEvents OperatorLabel As Label
     Friend WithEvents btnCalculate As Button
     Friend WithEvents tbResult As TextBox
     Friend WithEvents cbExamples As ComboBox

@@ -37,7 +37,7 @@ Partial Class Transform2_SCF
         Me.btnAccept = New System.Windows.Forms.Button()
         Me.btnCancel = New System.Windows.Forms.Button()
         Me.chkSCF = New System.Windows.Forms.CheckBox()
-        Me.tbFormula = New System.Windows.Forms.Button()
+        Me.btnFormula = New System.Windows.Forms.Button()
         Me.cbExamples = New System.Windows.Forms.ComboBox()
         CType(Me.WebView21, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.SplitContainer1, System.ComponentModel.ISupportInitialize).BeginInit()
@@ -61,7 +61,7 @@ Partial Class Transform2_SCF
         Me.InputATextBox.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.InputATextBox.Location = New System.Drawing.Point(55, 17)
-        Me.InputATextBox.Name = "tbB"
+        Me.InputATextBox.Name = "InputATextBox"
         Me.InputATextBox.Size = New System.Drawing.Size(716, 33)
         Me.InputATextBox.TabIndex = 1
         '
@@ -70,7 +70,7 @@ Partial Class Transform2_SCF
         Me.InputBTextBox.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.InputBTextBox.Location = New System.Drawing.Point(55, 61)
-        Me.InputBTextBox.Name = "tbA"
+        Me.InputBTextBox.Name = "InputBTextBox"
         Me.InputBTextBox.Size = New System.Drawing.Size(716, 33)
         Me.InputBTextBox.TabIndex = 3
         '
@@ -210,14 +210,14 @@ Partial Class Transform2_SCF
         Me.chkSCF.Text = "SCF"
         Me.chkSCF.UseVisualStyleBackColor = True
         '
-        'tbFormula
+        'btnFormula
         '
-        Me.tbFormula.Location = New System.Drawing.Point(220, 109)
-        Me.tbFormula.Name = "tbFormula"
-        Me.tbFormula.Size = New System.Drawing.Size(134, 33)
-        Me.tbFormula.TabIndex = 6
-        Me.tbFormula.Text = "Fomula"
-        Me.tbFormula.UseVisualStyleBackColor = True
+        Me.btnFormula.Location = New System.Drawing.Point(220, 109)
+        Me.btnFormula.Name = "btnFormula"
+        Me.btnFormula.Size = New System.Drawing.Size(134, 33)
+        Me.btnFormula.TabIndex = 6
+        Me.btnFormula.Text = "Fomula"
+        Me.btnFormula.UseVisualStyleBackColor = True
         '
         'cbExamples
         '
@@ -234,7 +234,7 @@ Partial Class Transform2_SCF
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(797, 528)
         Me.Controls.Add(Me.cbExamples)
-        Me.Controls.Add(Me.tbFormula)
+        Me.Controls.Add(Me.btnFormula)
         Me.Controls.Add(Me.chkSCF)
         Me.Controls.Add(Me.btnCancel)
         Me.Controls.Add(Me.btnAccept)
@@ -278,6 +278,6 @@ Partial Class Transform2_SCF
     Friend WithEvents tbDblGCF As TextBox
     Friend WithEvents tbDblSCF As TextBox
     Friend WithEvents chkSCF As CheckBox
-    Friend WithEvents tbFormula As Button
+    Friend WithEvents btnFormula As Button
     Friend WithEvents cbExamples As ComboBox
 End Class

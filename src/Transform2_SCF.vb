@@ -237,7 +237,7 @@ Public Class Transform2_SCF
     End Sub
 
 
-    Private Sub tbFormula_Click(sender As Object, e As EventArgs) Handles tbFormula.Click
+    Private Sub tbFormula_Click(sender As Object, e As EventArgs) Handles btnFormula.Click
         Try
 
             Dim listA As New List(Of String)
@@ -304,12 +304,12 @@ Public Class Transform2_SCF
         End Try
     End Sub
 
-    Private Function GetTerm(v() As String, i As Integer, ByRef startsPeriodicity As Integer, Optional IsRecusive As Boolean = False) As String
+    Private Function GetTerm(v() As String, i As Integer, ByRef startsPeriodicity As Integer, Optional IsRecursive As Boolean = False) As String
         Dim strB As String = ""
         Try
             Dim bb As String = ""
             Dim ii As Integer = i
-            If Not IsRecusive AndAlso startsPeriodicity > -1 Then
+            If Not IsRecursive AndAlso startsPeriodicity > -1 Then
                 ' Once a pipe has been seen, indices wrap inside v(startsPeriodicity..end).
                 ' Example: with 2 entries and the pipe on the first, i = 3 gives 0 + 3 Mod 2 = 1.
                 ' Recursive calls skip the wrap.

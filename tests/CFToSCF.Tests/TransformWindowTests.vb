@@ -55,7 +55,7 @@ Public Class TransformWindowTests
                     Next
                 End Sub
             answer.Start()
-            t.tbFormula.PerformClick()
+            t.btnFormula.PerformClick()
         End Using
     End Sub
 
