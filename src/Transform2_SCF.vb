@@ -237,7 +237,7 @@ Public Class Transform2_SCF
     End Sub
 
 
-    Private Sub tbFormula_Click(sender As Object, e As EventArgs) Handles btnFormula.Click
+    Private Sub btnFormula_Click(sender As Object, e As EventArgs) Handles btnFormula.Click
         Try
 
             Dim listA As New List(Of String)
